@@ -86,7 +86,7 @@ Public Class frmLogin
         Else
             '用户使用默认信息
             sOA_SKey = "YOUR_CONSUMER_KEY"
-            sOA_SSec = sOA_SSec
+            sOA_SSec = "YOUR_CONSUMER_SECRET"
         End If
 
 

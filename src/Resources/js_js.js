@@ -1,0 +1,4 @@
+// Script of the exported pages: shows or hides the box of a replied-to or reposted status.
+function triggerIRTbox(id) {
+    $('#irtbox' + id).toggle();
+}
