@@ -1435,7 +1435,7 @@ l_NextPage2:
 
         'Step#6.完成
         MsgBox("备份完成！导出的数据存放在" & vbNewLine & sOutputPath & vbNewLine & "按确定打开该文件夹，打开p1.html或index.html即可查看。", MsgBoxStyle.Information, "完成")
-        Process.Start("explorer.exe", sOutputPath)
+        Process.Start("explorer.exe", """" & sOutputPath.Replace("\", IO.Path.DirectorySeparatorChar) & """")
     End Sub
 
     '下载URL并转换为Base64

@@ -276,7 +276,7 @@ Module modStub
     Private Function doStatusJson(ByVal s As JObject, ByVal sViewer As String, ByVal bNested As Boolean) As JObject
         Dim j As New JObject From {
             {"id", s("id")}, {"rawid", s("rawid")}, {"created_at", doFormatDate(CDate(s("created_at")))},
-            {"text", WebUtility.HtmlEncode(s("text").ToString)}, {"source", "网页"}, {"truncated", False},
+            {"text", Security.SecurityElement.Escape(s("text").ToString)}, {"source", "网页"}, {"truncated", False},
             {"favorited", doList("favorites", sViewer).Contains(s("id").ToString)}, {"user", doUserJson(s("user").ToString)}}
         Dim o As JObject = If(s("reply_to") Is Nothing, Nothing, doFindStatus(s("reply_to").ToString))
         If o IsNot Nothing Then
@@ -297,7 +297,7 @@ Module modStub
 
     Private Function doDMJson(ByVal d As JObject, ByVal bNested As Boolean) As JObject
         Dim j As New JObject From {
-            {"id", d("id")}, {"text", WebUtility.HtmlEncode(d("text").ToString)}, {"created_at", doFormatDate(CDate(d("created_at")))},
+            {"id", d("id")}, {"text", Security.SecurityElement.Escape(d("text").ToString)}, {"created_at", doFormatDate(CDate(d("created_at")))},
             {"sender_id", d("from")}, {"recipient_id", d("to")},
             {"sender_screen_name", dicUsers(d("from").ToString)("name")}, {"recipient_screen_name", dicUsers(d("to").ToString)("name")},
             {"sender", doUserJson(d("from").ToString)}, {"recipient", doUserJson(d("to").ToString)}}

@@ -27,7 +27,10 @@ Module modRunner
                 Console.WriteLine("PASS " & m.Name)
             Catch ex As Exception
                 iFailed += 1
-                Console.WriteLine("FAIL " & m.Name & ": " & If(ex.InnerException, ex).Message)
+                Do While ex.InnerException IsNot Nothing
+                    ex = ex.InnerException
+                Loop
+                Console.WriteLine("FAIL " & m.Name & ": " & ex.Message & If(TypeOf ex Is CheckException, "", vbLf & ex.ToString))
             End Try
         Next
         Console.WriteLine(iPassed & " passed, " & iFailed & " failed")
@@ -35,7 +38,7 @@ Module modRunner
     End Sub
 
     Public Sub Check(ByVal b As Boolean, ByVal sWhat As String)
-        If Not b Then Throw New Exception(sWhat & " (messages: " & String.Join(" | ", lstMsg) & ")")
+        If Not b Then Throw New CheckException(sWhat & " (messages: " & String.Join(" | ", lstMsg) & ")")
     End Sub
 
     '处理消息，直到条件成立
@@ -91,3 +94,10 @@ Module modRunner
         Next
     End Sub
 End Module
+
+Public Class CheckException
+    Inherits Exception
+    Public Sub New(ByVal s As String)
+        MyBase.New(s)
+    End Sub
+End Class

@@ -1,15 +1,16 @@
 ' One test a job (shared/JOBS.md J1-J12), through the program's forms against the server in stubs/.
 Module testJobs
-    Public ReadOnly Property Main As frmMain
+    Public ReadOnly Property MainForm As frmMain
         Get
             Return Global.prjFanhe2.My.MyProject.Forms.frmMain
         End Get
     End Property
 
     '在登录窗口中登录，返回窗口（成功时已销毁）
-    Public Function Login(ByVal sUser As String, ByVal sPwd As String, Optional ByVal sKey As String = "", Optional ByVal sSec As String = "") As frmLogin
-        sSYS_APIBase = sStub
-        sSYS_OAuthBase = sStub & "oauth/"
+    Public Function Login(ByVal sUser As String, ByVal sPwd As String, Optional ByVal sKey As String = "", Optional ByVal sSec As String = "",
+                          Optional ByVal sServer As String = sStub) As frmLogin
+        sSYS_APIBase = sServer
+        sSYS_OAuthBase = sServer & "oauth/"
         Dim f As New frmLogin
         f.Show()
         f.txtLogin_Usr.Text = sUser
@@ -29,7 +30,7 @@ Module testJobs
         f = Login("test", "123456", "nosuchkey", "x")
         Check(LastMsg.Contains("自定义API信息有误"), "unknown consumer")
         f = Login("test", "123456")
-        Check(f.IsDisposed And Main.Visible And sCU_UID = "test", "logged in, frmMain shown")
+        Check(f.IsDisposed And MainForm.Visible And sCU_UID = "test", "logged in, frmMain shown")
     End Sub
 
     Public Sub J02_Account()
@@ -48,7 +49,7 @@ Module testJobs
         doAPI_LoadSingleStatus("t1")
         Dim r As Integer = iOA_APIRemaining
         Check(doSYS_GenerateAPIInfo() = "API [" & (r - 1) & "/" & iOA_APILimit & "]" And s1 <> "API [0/0]", "label falls with each call: " & s1)
-        Main.lblAPI.PerformClick()
+        MainForm.lblAPI.PerformClick()
         WaitFor(Function() lstMsg.Count > 0)
         Check(LastMsg.Contains("API剩余次数：" & (r - 1)) And LastMsg.Contains("重置时间"), "click shows the allowance")
     End Sub
@@ -57,24 +58,24 @@ Module testJobs
         Login("test", "123456")
         Dim eRight As New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0)
         qAnswers.Enqueue(DialogResult.Yes) : qAnswers.Enqueue("statuses/show.json?id=t2")
-        CallPrivate(Main, "lblAPI_MouseUp", Main.lblAPI, eRight)
+        CallPrivate(MainForm, "lblAPI_MouseUp", MainForm.lblAPI, eRight)
         Check(LastMsg.Contains("返回码: 1") And LastMsg.Contains("""repost_status_id"":""b1"""), "GET shows the raw reply")
         qAnswers.Enqueue(DialogResult.No) : qAnswers.Enqueue("statuses/update.json") : qAnswers.Enqueue("status=debug post")
-        CallPrivate(Main, "lblAPI_MouseUp", Main.lblAPI, eRight)
+        CallPrivate(MainForm, "lblAPI_MouseUp", MainForm.lblAPI, eRight)
         Check(LastMsg.Contains("返回码: 1") And LastMsg.Contains("debug post"), "POST shows the raw reply")
         qAnswers.Enqueue(DialogResult.Cancel)
         Dim n As Integer = lstMsg.Count
-        CallPrivate(Main, "lblAPI_MouseUp", Main.lblAPI, eRight)
+        CallPrivate(MainForm, "lblAPI_MouseUp", MainForm.lblAPI, eRight)
         Check(lstMsg.Count = n + 1, "Cancel does nothing")
     End Sub
 
     Public Sub J05_PostStatus()
         Login("test", "123456", "CustomKey", "CustomSecret")
         qAnswers.Enqueue("来自饭盒的消息")
-        CallPrivate(Main, "imgUser_Avatar_MouseClick", Main.imgUser_Avatar, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        CallPrivate(MainForm, "imgUser_Avatar_MouseClick", MainForm.imgUser_Avatar, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
         Check(LastMsg = "发送成功", "posted")
         Dim o As objData = doAPI_LoadStatus("test", 1, 1, "")
-        Check(CType(o.oData(0), objFFStatus).sContent = "来自饭盒的消息", "the server holds it")
+        Check(CType(o.oData(0), objFFStatus).sContent = "来自饭盒的消息", "the server holds it: " & CType(o.oData(0), objFFStatus).sContent)
     End Sub
 
     Public Sub J06_About()
@@ -84,7 +85,7 @@ Module testJobs
                                                  sInfo = f.Controls("lblAppInfo").Text
                                                  f.Close()
                                              End Sub))
-        CallPrivate(Main, "WndProc", Message.Create(Main.Handle, frmMain.WM_SYSCOMMAND, New IntPtr(frmMain.MENUITEM_ABOUT), IntPtr.Zero))
+        CallPrivate(MainForm, "WndProc", Message.Create(MainForm.Handle, frmMain.WM_SYSCOMMAND, New IntPtr(frmMain.MENUITEM_ABOUT), IntPtr.Zero))
         Check(sInfo = sSYS_AppName & " ver " & sSYS_AppVer, "about shows name and version: " & sInfo)
     End Sub
 End Module
