@@ -17,7 +17,7 @@ Module modRunner
         AddHandler t.Tick, AddressOf doAnswer
         t.Start()
         Dim iPassed As Integer, iFailed As Integer
-        For Each m In GetType(modRunner).Assembly.GetTypes.Where(Function(x) x.Name.StartsWith("test")).SelectMany(Function(x) x.GetMethods.Where(Function(y) y.DeclaringType Is x And y.Name Like "[JR]##_*"))
+        For Each m In GetType(modRunner).Assembly.GetTypes.Where(Function(x) x.Name.StartsWith("test")).SelectMany(Function(x) x.GetMethods.Where(Function(y) y.DeclaringType Is x And y.Name Like "[JR]##_*")).OrderBy(Function(x) x.Name)
             If args.Length > 0 AndAlso Not m.Name.Contains(args(0)) Then Continue For
             lstMsg.Clear()
             qAnswers.Clear()
@@ -32,6 +32,10 @@ Module modRunner
                 Loop
                 Console.WriteLine("FAIL " & m.Name & ": " & ex.Message & If(TypeOf ex Is CheckException, "", vbLf & ex.ToString))
             End Try
+        Next
+        '先销毁已关闭的对话框，否则Mono在退出时销毁它们会出错
+        For Each f As Form In lstHandled
+            f.Dispose()
         Next
         Console.WriteLine(iPassed & " passed, " & iFailed & " failed")
         Environment.Exit(If(iFailed = 0, 0, 1))
