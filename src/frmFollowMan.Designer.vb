@@ -80,6 +80,7 @@ Partial Class frmFollowMan
         'objStatusBar
         '
         Me.objStatusBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.lblStatus_spring, Me.lblAPI})
+        Me.objStatusBar.SizingGrip = False
         Me.objStatusBar.Location = New System.Drawing.Point(0, 278)
         Me.objStatusBar.Name = "objStatusBar"
         Me.objStatusBar.Size = New System.Drawing.Size(480, 22)

@@ -114,6 +114,7 @@ Partial Class frmProfile
         'objStatusBar
         '
         Me.objStatusBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.lblStatus_spring, Me.lblAPI})
+        Me.objStatusBar.SizingGrip = False
         Me.objStatusBar.Location = New System.Drawing.Point(0, 218)
         Me.objStatusBar.Name = "objStatusBar"
         Me.objStatusBar.Size = New System.Drawing.Size(360, 22)
