@@ -471,7 +471,8 @@ l_NextPage2:
 #End Region
 
     Private Sub bw_Worker_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw_Worker.RunWorkerCompleted
-        Call doUpdateStatus("操作完成")
+        Call doUpdateStatus(IIf(e.Error Is Nothing, "操作完成", "操作失败"))
+        If e.Error IsNot Nothing Then MsgBox("备份失败：" & e.Error.Message, MsgBoxStyle.Exclamation, "错误")
         Call doSwitchControlEnabled(btnDoWork)
         Call doSwitchControlEnabled(btnExport)
         Call doSwitchControlEnabled(objPanel1)
@@ -594,13 +595,13 @@ l_NextPage2:
                   " sender=""" & o.sSND_UID & """>")
 
         sb.Append("<created_at>" & o.dCreatedAt.ToString & "</created_at>")
-        sb.Append("<content>" & o.sContent & "</content>")
+        sb.Append("<content>" & Security.SecurityElement.Escape(o.sContent) & "</content>")
         sb.Append("<source>" & o.sSource & "</source>")
         If Not String.IsNullOrEmpty(o.sIRT_ID) And Not String.IsNullOrEmpty(o.sIRT_USN) Then
-            sb.Append("<in_reply_to id=""" & o.sIRT_ID & """ name=""" & o.sIRT_USN & """ />")
+            sb.Append("<in_reply_to id=""" & o.sIRT_ID & """ name=""" & Security.SecurityElement.Escape(o.sIRT_USN) & """ />")
         End If
         If Not String.IsNullOrEmpty(o.sRP_ID) And Not String.IsNullOrEmpty(o.sRP_USN) Then
-            sb.Append("<repost id=""" & o.sRP_ID & """ name=""" & o.sRP_USN & """ />")
+            sb.Append("<repost id=""" & o.sRP_ID & """ name=""" & Security.SecurityElement.Escape(o.sRP_USN) & """ />")
         End If
 
         If Not String.IsNullOrEmpty(o.sIMG_URL) Then
@@ -627,14 +628,14 @@ l_NextPage2:
         sb.Clear()
         sb.Append("<dm id=""" & o.lID & """>")
         sb.Append("<created_at>" & o.dCreatedAt.ToString & "</created_at>")
-        sb.Append("<content>" & o.sContent & "</content>")
-        sb.Append("<sender uid=""" & o.sSND_UID & """ uname=""" & o.sSND_USN & """ avatar=""" & o.sSND_Avatar & """ />")
-        sb.Append("<receiver uid=""" & o.sRCV_UID & """ uname=""" & o.sRCV_USN & """ avatar=""" & o.sRCV_Avatar & """ />")
+        sb.Append("<content>" & Security.SecurityElement.Escape(o.sContent) & "</content>")
+        sb.Append("<sender uid=""" & o.sSND_UID & """ uname=""" & Security.SecurityElement.Escape(o.sSND_USN) & """ avatar=""" & o.sSND_Avatar & """ />")
+        sb.Append("<receiver uid=""" & o.sRCV_UID & """ uname=""" & Security.SecurityElement.Escape(o.sRCV_USN) & """ avatar=""" & o.sRCV_Avatar & """ />")
         If o.objIRT IsNot Nothing Then
             objIRT = o.objIRT
             sb.Append("<irt id=""" & objIRT.lID & """>")
             sb.Append("<created_at>" & objIRT.dCreatedAt.ToString & "</created_at>")
-            sb.Append("<content>" & objIRT.sContent & "</content>")
+            sb.Append("<content>" & Security.SecurityElement.Escape(objIRT.sContent) & "</content>")
             sb.Append("</irt>")
         End If
         sb.Append("</dm>")
@@ -664,7 +665,7 @@ l_NextPage2:
         sb.Append("<users>")
         For Each u In lstAllUsers
             sb.Append("<user id=""" & u.sID & """" & _
-                        " name=""" & u.sName & """" & _
+                        " name=""" & Security.SecurityElement.Escape(u.sName) & """" & _
                         " avatar_data=""" & doAF_DownloadFileAsBase64(sFileDesc:="用户头像", sURL:=u.sAvatar) & """/>")
         Next
         sb.Append("</users>")
@@ -680,7 +681,7 @@ l_NextPage2:
         oCU_AvatarImage.Save(ms, Imaging.ImageFormat.Jpeg)
         sb.Clear()
         sb.Append("<baseuser>")
-        sb.Append("<profile uid=""" & sCU_UID & """ uname=""" & sCU_Name & """ />")
+        sb.Append("<profile uid=""" & sCU_UID & """ uname=""" & Security.SecurityElement.Escape(sCU_Name) & """ />")
         sb.Append("<created_at>" & dCU_RegDate.ToString & "</created_at>")
 
         sb.Append("<statistics fo=""" & iCU_Fo & """ foer=""" & iCU_Foer & """ status=""" & iCU_Status & """ fav=""" & iCU_Fav & """ />")
@@ -1281,7 +1282,7 @@ l_NextPage2:
             s = s.Replace("{$font-family}", """宋体"", SimSun")
         End If
 
-        s = s.Replace("{$datainfo_title}", Net.WebUtility.HtmlEncode(x.SelectSingleNode("/data/baseuser/profile").Attributes("uname").InnerText & "的饭否" & IIf(sDataType = "status", "消息", "收藏") & "备份"))
+        s = s.Replace("{$datainfo_title}", Net.WebUtility.HtmlEncode(x.SelectSingleNode("/data/baseuser/profile").Attributes("uname").InnerText & "的饭否" & IIf(sDataType = "status", "消息", IIf(sDataType = "fav", "收藏", "私信")) & "备份"))
 
         'Step#1.用户头像背景
         s = s.Replace("{$userinfo_bgcolor}", Net.WebUtility.HtmlEncode(x.SelectSingleNode("/data/baseuser/decoset").Attributes("bg").InnerText))
@@ -1459,6 +1460,7 @@ l_nextstep:
             Exit For
 l_continue:
         Next
+        wc.Dispose()
         If i = 4 Then
             doUpdateStatus("下载失败") '尝试3次仍失败，放弃
             Return String.Empty
@@ -1476,7 +1478,7 @@ l_continue:
     Private Function doAF_ReadResourceImageToBase64(bmpRes As Bitmap) As String
         Dim ms As New IO.MemoryStream
         bmpRes.Save(ms, Imaging.ImageFormat.Png)
-        Dim sBase64 As String = Convert.ToBase64String(ms.GetBuffer)
+        Dim sBase64 As String = Convert.ToBase64String(ms.ToArray)
         ms.Dispose()
         Return sBase64
     End Function

@@ -18,9 +18,9 @@ Public Class frmLogin
     Private Sub btnLogin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLogin.Click
         '空字段检测
         If doCheckEmptyField() = True Then
-            ' RunWorkerAsync throws if the worker is still busy. The button is only disabled once
-            ' DoWork reaches doSwitchControlEnable.
-            bw_Login.RunWorkerAsync()
+            ' The button is only disabled once DoWork reaches doSwitchControlEnable, so a second
+            ' click while the worker is busy is ignored. The boxes are read here, on the UI thread.
+            If Not bw_Login.IsBusy Then bw_Login.RunWorkerAsync(New String() {txtLogin_Usr.Text, txtLogin_Pwd.Text, txtCustomAPI_Key.Text, txtCustomAPI_Sec.Text})
         Else
             Call doChangeStatusText("请输入完整的登录信息！", False)
         End If
@@ -78,11 +78,12 @@ Public Class frmLogin
     '后台工作：检查登录合法性
     Private Sub bw_Login_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bw_Login.DoWork
         '从窗体中获取自定义API信息
-        If (Not String.IsNullOrEmpty(txtCustomAPI_Key.Text) Or Not String.IsNullOrEmpty(txtCustomAPI_Sec.Text)) Then
+        Dim sInput() As String = e.Argument
+        If (Not String.IsNullOrEmpty(sInput(2)) Or Not String.IsNullOrEmpty(sInput(3))) Then
             '用户填写了自定义API，确认写入
-            sOA_SKey = LCase(txtCustomAPI_Key.Text)
+            sOA_SKey = LCase(sInput(2))
             ' The custom values are used when either box has text, so one of them may be empty.
-            sOA_SSec = LCase(txtCustomAPI_Sec.Text)
+            sOA_SSec = LCase(sInput(3))
         Else
             '用户使用默认信息
             sOA_SKey = "YOUR_CONSUMER_KEY"
@@ -98,7 +99,7 @@ Public Class frmLogin
         'xAuth登录，获得accessToken/accessSecret
         Dim oReturn As objReturn
         ' This runs after sOA_SKey and sOA_SSec are set above.
-        oReturn = doAPI_XAuth(txtLogin_Usr.Text, txtLogin_Pwd.Text)
+        oReturn = doAPI_XAuth(sInput(0), sInput(1))
         '处理WebClient返回
         Select Case oReturn.iCode
             Case 1

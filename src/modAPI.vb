@@ -186,7 +186,7 @@ Public Module modAPI
         o.sSND_USN = j("user")("screen_name")
         o.sSND_Avatar = j("user")("profile_image_url")
         o.dCreatedAt = doAPI_ParseDate(j("created_at"))
-        o.sContent = j("text")
+        o.sContent = Net.WebUtility.HtmlDecode(j("text"))
         o.sSource = j("source")
         o.sIRT_ID = j("in_reply_to_status_id")
         o.sIRT_USN = j("in_reply_to_screen_name")
@@ -201,7 +201,7 @@ Public Module modAPI
         Dim o As New objFFPM
         o.lID = j("id")
         o.dCreatedAt = doAPI_ParseDate(j("created_at"))
-        o.sContent = j("text")
+        o.sContent = Net.WebUtility.HtmlDecode(j("text"))
         o.sSND_UID = j("sender_id")
         o.sSND_USN = j("sender_screen_name")
         o.sSND_Avatar = j("sender")("profile_image_url")

@@ -53,6 +53,8 @@ Module testBackup
         Check(x.SelectSingleNode("//status[@id='t1']/in_reply_to_data[@id='a1']") IsNot Nothing And
               x.SelectSingleNode("//status[@id='t2']/repost_data[@id='b1']/attachimg").Attributes("data").Value <> "", "originals and their photos")
         Check(IDs(x, "/data/users/user") = "test,bob,alice" And x.SelectSingleNode("/data/users/user[@id='bob']").Attributes("avatar_data").Value <> "", "users once each, with avatars: " & IDs(x, "/data/users/user"))
+        Check(x.SelectSingleNode("//repost_data[@id='b1']/content").InnerText = "Bob的第一条消息 <hello> & ""hi""" And
+              x.SelectSingleNode("/data/users/user[@id='bob']").Attributes("name").Value = "Bob & ""Co""", "text and names as they are")
         Check(x.SelectSingleNode("/data/baseuser/profile").Attributes("uid").Value = "test" And x.SelectSingleNode("/data/baseuser/avatar").InnerText <> "", "the account")
         x = LoadXML(Backup("optDataType_Status", sLog, 1, 1, False))
         Check(x.SelectNodes("//in_reply_to_data|//repost_data").Count = 0 And x.SelectNodes("//status").Count = 20, "without originals")
@@ -64,6 +66,19 @@ Module testBackup
         Check(IDs(x, "/data/statuses/status") = "b1,a1", "favourites")
         Login("empty", "empty123")
         Check(Backup("optDataType_Status", sLog) = "" And sLog.Contains("没有可以备份的数据"), "nothing to back up")
+        '等待额度时文件夹被删除：报告失败，而非完成
+        Login("test", "123456", sServer:=sStubLimited)
+        sSYS_AppPath = IO.Path.Combine(IO.Path.GetTempPath, "gone" & Now.Ticks) & "/"
+        IO.Directory.CreateDirectory(sSYS_AppPath)
+        MainForm.btnFunc_Backup.PerformClick()
+        Backupform.optSettings_DownloadIRTOriginal.Checked = True
+        Backupform.btnDoWork.PerformClick()
+        WaitFor(Function() Backupform.lstStatus.Items.Cast(Of String).Any(Function(s) s.Contains("恢复时间")))
+        IO.Directory.Delete(sSYS_AppPath, True)
+        WaitFor(Function() LastMsg.Contains("备份失败"))
+        Check(Backupform.lblOneLineStatus.Text = "操作失败", "failure reported: " & Backupform.lblOneLineStatus.Text)
+        Backupform.Close()
+        sSYS_AppPath = IO.Path.GetTempPath
     End Sub
 
     Public Sub J08_Export()

@@ -8,7 +8,7 @@ Module testJobs
 
     '在登录窗口中登录，返回窗口（成功时已销毁）
     Public Function Login(ByVal sUser As String, ByVal sPwd As String, Optional ByVal sKey As String = "", Optional ByVal sSec As String = "",
-                          Optional ByVal sServer As String = sStub) As frmLogin
+                          Optional ByVal sServer As String = sStub, Optional ByVal iClicks As Integer = 1) As frmLogin
         sSYS_APIBase = sServer
         sSYS_OAuthBase = sServer & "oauth/"
         Dim f As New frmLogin
@@ -17,7 +17,9 @@ Module testJobs
         f.txtLogin_Pwd.Text = sPwd
         f.txtCustomAPI_Key.Text = sKey
         f.txtCustomAPI_Sec.Text = sSec
-        f.btnLogin.PerformClick()
+        For i As Integer = 1 To iClicks
+            f.btnLogin.PerformClick()
+        Next
         WaitFor(Function() f.IsDisposed OrElse (Not f.bw_Login.IsBusy And f.btnLogin.Enabled))
         Return f
     End Function
@@ -29,7 +31,7 @@ Module testJobs
         Check(LastMsg.Contains("用户名或密码错误"), "wrong password shows the server's text")
         f = Login("test", "123456", "nosuchkey", "x")
         Check(LastMsg.Contains("自定义API信息有误"), "unknown consumer")
-        f = Login("test", "123456")
+        f = Login("test", "123456", iClicks:=2)
         Check(f.IsDisposed And MainForm.Visible And sCU_UID = "test", "logged in, frmMain shown")
     End Sub
 
@@ -72,7 +74,7 @@ Module testJobs
     Public Sub J05_PostStatus()
         Login("test", "123456", "CustomKey", "CustomSecret")
         qAnswers.Enqueue("来自饭盒的消息")
-        CallPrivate(MainForm, "imgUser_Avatar_MouseClick", MainForm.imgUser_Avatar, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        CallPrivate(MainForm, "imgUser_Avatar_MouseClick", MainForm.imgUser_Avatar, New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0))
         Check(LastMsg = "发送成功", "posted")
         Dim o As objData = doAPI_LoadStatus("test", 1, 1, "")
         Check(CType(o.oData(0), objFFStatus).sContent = "来自饭盒的消息", "the server holds it: " & CType(o.oData(0), objFFStatus).sContent)

@@ -63,7 +63,7 @@ Module testTools
         Login("bob", "bob123")
         qAnswers.Enqueue(New Action(Of Form)(Sub(f)
                                                  Dim p As frmProfile = f
-                                                 Check(p.txtName.Text = "Bob", "filled from the account")
+                                                 Check(p.txtName.Text = "Bob & ""Co""", "filled from the account")
                                                  p.txtName.Text = "鲍勃"
                                                  p.txtLocation.Text = "广州"
                                                  p.btnSave.PerformClick()
