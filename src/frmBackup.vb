@@ -145,7 +145,6 @@ Public Class frmBackup
 
 #Region "One time procedures"
     Private Sub doInitializeForm()
-        'Start code
         Me.Text = doSYS_GenerateWndTitle("数据备份")
         Me.MaximizeBox = False
         Me.Icon = My.Resources.ico32
@@ -527,7 +526,7 @@ l_NextPage2:
         Dim iIndexEnd As Integer = IIf(iDataToProcess > 0, iIndexStart + iDataToProcess - 1, lstData.Count - 1)
         For i = iIndexStart To iIndexEnd
             If i > lstData.Count - 1 Then Exit For
-            os = CType(lstData(i), objFFStatus)
+            os = lstData(i)
             sb.Append(doProcessData_MakeXMLNode_Status("status", False, os, lstTempRelatedUser))
             If bShowIRT And Not String.IsNullOrEmpty(os.sIRT_ID) Then
                 Call doUpdateStatus("正在下载 " & os.sID & " 的回复源 " & os.sIRT_ID & "...")
@@ -1050,10 +1049,10 @@ l_NextPage2:
             'Step#2.生成页面
             For p As Integer = 1 To iPageCount
                 'Step#2.1.生成一页上方的用户信息
-                sb.Append(doExportData_MakeHTMLOutput_0102(x, sDataType, sOutputPath, bUseBetterFont))
+                sb.Append(doExportData_MakeHTMLOutput_PageHeader(x, sDataType, sOutputPath, bUseBetterFont))
 
                 'Step#2.2.把用户消息追加到主消息框
-                Dim iStart As Integer = 0 + (p - 1) * 100
+                Dim iStart As Integer = (p - 1) * 100
                 Dim iEnd As Integer = 99 + (p - 1) * 100
                 Dim l As Integer
                 For l = iStart To iEnd
@@ -1072,7 +1071,7 @@ l_NextPage2:
 
         Else
             '不分页输出历史记录
-            sb.Append(doExportData_MakeHTMLOutput_0102(x, sDataType, sOutputPath, bUseBetterFont))
+            sb.Append(doExportData_MakeHTMLOutput_PageHeader(x, sDataType, sOutputPath, bUseBetterFont))
             For p As Integer = 0 To xNL.Count - 1
                 Call doExportData_MakeHTMLOutput_Status_ParseDataNode(x, p, sTmpStr, sb, sOutputPath)
             Next
@@ -1099,7 +1098,7 @@ l_NextPage2:
 
             'Step#3.1.添加消息框
             sOutput.Append(doSYS_UnBase64Text("PGRpdiBjbGFzcz0iY29sZmlsbGVyIj48L2Rpdj4NCgkJPGRpdiBjbGFzcz0ic3RhdHVzYm94IHNoYWRvdyI+"))
-            sOutput.Append(doExportData_MakeHTMLOutput_040506(xN, sOutputPath, False))  '向消息框内追加带图消息、文本消息及消息属性（时间、来源、收藏)
+            sOutput.Append(doExportData_MakeHTMLOutput_StatusBody(xN, sOutputPath, False))  '向消息框内追加带图消息、文本消息及消息属性（时间、来源、收藏)
             Dim xN_IRT As XmlNode = xN.SelectSingleNode("in_reply_to")
             If Not xN_IRT Is Nothing Then
                 '插入回复/转发信息
@@ -1161,7 +1160,7 @@ l_NextPage2:
             End Select
         End If
 
-        Dim sl_SenderAvatar As String
+        Dim sRelatedAvatarID As String
         If chkExport_HTML_100perPage.Checked Then
             '分页输出历史记录
             'Step#1.计算页数
@@ -1176,14 +1175,14 @@ l_NextPage2:
             'Step#2.生成页面
             For p As Integer = 1 To iPageCount
                 'Step#2.1.生成一页上方的用户信息
-                sb.Append(doExportData_MakeHTMLOutput_0102(x, sDataType, sOutputPath, bUseBetterFont))
+                sb.Append(doExportData_MakeHTMLOutput_PageHeader(x, sDataType, sOutputPath, bUseBetterFont))
 
                 'Step#2.2.把用户消息追加到主消息框
-                Dim iStart As Integer = 0 + (p - 1) * 100
+                Dim iStart As Integer = (p - 1) * 100
                 Dim iEnd As Integer = 99 + (p - 1) * 100
                 Dim l As Integer
                 For l = iStart To iEnd
-                    Call doExportData_MakeHTMLOutput_PM_ParseDataNodeFromXML(l, x, s, sDataType, sl_SenderAvatar, sOutputPath, sb)
+                    Call doExportData_MakeHTMLOutput_PM_ParseDataNodeFromXML(l, x, s, sDataType, sRelatedAvatarID, sOutputPath, sb)
                 Next
 
                 'Step#2.3.封尾
@@ -1198,10 +1197,10 @@ l_NextPage2:
 
         Else
             '不分页输出历史记录
-            sb.Append(doExportData_MakeHTMLOutput_0102(x, sDataType, sOutputPath, bUseBetterFont))
+            sb.Append(doExportData_MakeHTMLOutput_PageHeader(x, sDataType, sOutputPath, bUseBetterFont))
 
             For p As Integer = 0 To xNL.Count - 1
-                Call doExportData_MakeHTMLOutput_PM_ParseDataNodeFromXML(p, x, s, sDataType, sl_SenderAvatar, sOutputPath, sb)
+                Call doExportData_MakeHTMLOutput_PM_ParseDataNodeFromXML(p, x, s, sDataType, sRelatedAvatarID, sOutputPath, sb)
             Next
             sb.Append(doSYS_UnBase64Text("PC9kaXY+DQoJPGRpdiBjbGFzcz0iY29sZmlsbGVyMiI+PC9kaXY+DQoJPGRpdiBjbGFzcz0icGFnZWJveCI+"))
             sb.Append(sbPages_ALL.ToString)
@@ -1267,7 +1266,7 @@ l_NextPage2:
         End If
     End Sub
 
-    Private Function doExportData_MakeHTMLOutput_0102(x As XmlDocument, sDataType As String, sOutputPath As String,
+    Private Function doExportData_MakeHTMLOutput_PageHeader(x As XmlDocument, sDataType As String, sOutputPath As String,
                                              bUseBetterFont As Boolean) As String
         '打开HTML文本/设置标题
         Dim s As String = String.Empty
@@ -1329,7 +1328,7 @@ l_NextPage2:
         Return sb.ToString
     End Function
 
-    Private Function doExportData_MakeHTMLOutput_040506(xN_Root As XmlNode, sOutputPath As String, bSimpleIRTInfo As Boolean) As String
+    Private Function doExportData_MakeHTMLOutput_StatusBody(xN_Root As XmlNode, sOutputPath As String, bSimpleIRTInfo As Boolean) As String
         Dim s As String
         Dim sb As New StringBuilder
         Dim xN As XmlNode = xN_Root.SelectSingleNode("attachimg")
@@ -1397,26 +1396,26 @@ l_NextPage2:
     Private Function doExportData_MakeHTMLOutput_IRTbox_Status(x As XmlDocument, xN_Root As XmlNode, sOutputPath As String) As String
         Dim s As String
         Dim sb As New StringBuilder
-        Dim sl_SenderAvatar As String = xN_Root.Attributes("sender").InnerText
+        Dim sSenderID As String = xN_Root.Attributes("sender").InnerText
 
         'Step#3.1.2 添加“回复信息框”
         s = doSYS_UnBase64Text("PGRpdiBjbGFzcz0iaXJ0Ym94IiBpZD0iaXJ0Ym94eyRzdGF0dXNfaXJ0X3Jhd2lkfSIgc3R5bGU9ImRpc3BsYXk6bm9uZTsiPg0KCQkJCTxkaXYgY2xhc3M9ImlydGJveF9hdmF0YXIiPjxpbWcgc3JjPSJpbWFnZXMveyRzdGF0dXNfaXJ0X3NlbmRlcl9hdmF0YXJ9IiB3aWR0aD0iNDgiIGhlaWdodD0iNDgiIC8+PC9kaXY+DQoJCQkJPGRpdiBjbGFzcz0iaXJ0Ym94X3N0YXR1cyI+")
         s = s.Replace("{$status_irt_rawid}", xN_Root.Attributes("rawid").InnerText)
-        s = s.Replace("{$status_irt_sender_avatar}", Net.WebUtility.HtmlEncode(sl_SenderAvatar & ".jpg"))
-        Dim xN_UInfo As XmlNode = x.SelectSingleNode("/data/users/user[@id='" & sl_SenderAvatar & "']")
+        s = s.Replace("{$status_irt_sender_avatar}", Net.WebUtility.HtmlEncode(sSenderID & ".jpg"))
+        Dim xN_UInfo As XmlNode = x.SelectSingleNode("/data/users/user[@id='" & sSenderID & "']")
         If Not xN_UInfo Is Nothing Then
             If Not String.IsNullOrEmpty(xN_UInfo.Attributes("avatar_data").InnerText) Then
-                doAF_SaveBase64(xN_UInfo.Attributes("avatar_data").InnerText, sOutputPath & "images\", sl_SenderAvatar & ".jpg")
+                doAF_SaveBase64(xN_UInfo.Attributes("avatar_data").InnerText, sOutputPath & "images\", sSenderID & ".jpg")
             Else
                 '没有头像（一般是用户数据被保存时对方已取消关注所致，用一张空白图替代
-                doAF_SaveBase64(doAF_ReadResourceImageToBase64(My.Resources.no_avatar), sOutputPath & "images\", sl_SenderAvatar & ".jpg")
+                doAF_SaveBase64(doAF_ReadResourceImageToBase64(My.Resources.no_avatar), sOutputPath & "images\", sSenderID & ".jpg")
             End If
         Else
             '没有头像
-            doAF_SaveBase64(doAF_ReadResourceImageToBase64(My.Resources.no_avatar), sOutputPath & "images\", sl_SenderAvatar & ".jpg")
+            doAF_SaveBase64(doAF_ReadResourceImageToBase64(My.Resources.no_avatar), sOutputPath & "images\", sSenderID & ".jpg")
         End If
         sb.Append(s)
-        sb.Append(doExportData_MakeHTMLOutput_040506(xN_Root, sOutputPath, True))
+        sb.Append(doExportData_MakeHTMLOutput_StatusBody(xN_Root, sOutputPath, True))
         sb.Append(doSYS_UnBase64Text("PC9kaXY+PGRpdiBjbGFzcz0iY2xlYXIiPjwvZGl2PjwvZGl2Pg=="))
         Return sb.ToString
     End Function
