@@ -78,7 +78,7 @@ Public Class frmAbout
 
         imgIcon.Image = My.Resources.ico_96
         ' The label reads "<name> ver <version>", with single spaces around "ver".
-        lblAppInfo.Text = sSYS_AppName & " " & "ver" & " " & sSYS_AppVer
+        lblAppInfo.Text = sSYS_AppName & " ver " & sSYS_AppVer
 
         imgAuthorFanfou.Image = My.Resources.fanfou_16
         ' The same text is set in the designer, so change both to keep them in step.

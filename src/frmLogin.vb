@@ -160,9 +160,9 @@ Public Class frmLogin
     '后台完成：操作收尾
     Private Sub bw_Login_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw_Login.RunWorkerCompleted
         '把结果传出到非后台线程
-        Dim bCancel As Boolean = e.Result
+        Dim bLoggedIn As Boolean = e.Result
         '是否成功登录
-        If bCancel = True Then
+        If bLoggedIn = True Then
             '退出
             Call doDisposeMe()
         End If

@@ -75,10 +75,10 @@ Public Class frmMain
         ' Posting is offered on a right click, only when both the consumer key and the secret
         ' differ from the placeholder values.
         If e.Button = Windows.Forms.MouseButtons.Right And sOA_SKey <> "YOUR_CONSUMER_KEY" And sOA_SSec <> "YOUR_CONSUMER_SECRET" Then
-            Dim sBA_Text As String, objReturn As objReturn
-            sBA_Text = InputBox("请输入消息内容，超过140字的部分将被服务器自动截断" & vbCrLf & "注：1个全角或半角字符均计为1个字符。", "发送消息")
-            If String.IsNullOrEmpty(sBA_Text) Then Exit Sub
-            objReturn = doAPI_PostStatus(sBA_Text, "", "")
+            Dim sStatusText As String, objReturn As objReturn
+            sStatusText = InputBox("请输入消息内容，超过140字的部分将被服务器自动截断" & vbCrLf & "注：1个全角或半角字符均计为1个字符。", "发送消息")
+            If String.IsNullOrEmpty(sStatusText) Then Exit Sub
+            objReturn = doAPI_PostStatus(sStatusText, "", "")
             ' An iCode of 1 means success. Any other code shows the server's text.
             If objReturn.iCode = 1 Then
                 MsgBox("发送成功", MsgBoxStyle.Information, "提示")
