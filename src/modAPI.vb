@@ -51,8 +51,8 @@ Public Module modAPI
         For Each sPair As String In s.Split("&"c)
             If sPair = "" Then Continue For
             Dim i As Integer = sPair.IndexOf("="c)
-            Dim k As String = IIf(i < 0, sPair, Left(sPair, Math.Max(i, 0)))
-            Dim v As String = IIf(i < 0, "", sPair.Substring(i + 1))
+            Dim k As String = If(i < 0, sPair, sPair.Substring(0, i))
+            Dim v As String = If(i < 0, "", sPair.Substring(i + 1))
             l.Add(New KeyValuePair(Of String, String)(Uri.UnescapeDataString(k.Replace("+", " ")), Uri.UnescapeDataString(v.Replace("+", " "))))
         Next
         Return l
